@@ -1,0 +1,6 @@
+Namespace MinoLix.Web.UI
+    ' The pages' base class.
+    Public Class BasePage
+        Inherits Page
+    End Class
+End Namespace
