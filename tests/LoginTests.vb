@@ -78,15 +78,15 @@ Public Class LoginTests
     <Fact>
     Public Sub FiveWrongPasswordsLockTheUserOut()
         For i As Integer = 1 To 5
-            LogIn("bob@example.com", "wrong")
+            LogIn("bob@example.info", "wrong")
         Next
-        Assert.Contains("exceeded the number of invalid password attempts", LogIn("bob@example.com", "bob-Secret1"))
+        Assert.Contains("exceeded the number of invalid password attempts", LogIn("bob@example.info", "bob-Secret1"))
     End Sub
 
     <Fact>
     Public Sub ForgotPasswordMailsAResetLink()
-        Assert.Contains("Email Sent", ForgotPassword("ann@example.com"))
-        Assert.Matches("To: ann@example.com[\s\S]*ticket=\S", Mail())
+        Assert.Contains("Email Sent", ForgotPassword("bob@example.info"))
+        Assert.Matches("To: bob@example.info[\s\S]*ticket=\S", Mail())
     End Sub
 
     <Fact>

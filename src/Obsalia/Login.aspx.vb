@@ -164,7 +164,7 @@ Partial Public Class Login
 
     Protected Sub lbtnForgotPassword_Click(ByVal sender As Object, ByVal e As EventArgs)
         If Not String.IsNullOrEmpty(txtEmail.Text.Trim()) Then
-            Dim emailRegex As New Regex("^([\w\.\-]+)@([\w\-]+)((\.(\w){2,3})+)$")
+            Dim emailRegex As New Regex("^([\w\.\-]+)@([\w\-]+)((\.(\w){2,})+)$")
 
             If (emailRegex.IsMatch(txtEmail.Text.Trim())) Then
                 ' The entered email is looked up as a user name. False leaves the user's
