@@ -115,7 +115,7 @@ Partial Public Class Login
         lblLoginError.Visible = False
 
         If Not System.Web.HttpContext.Current.Request.UrlReferrer Is Nothing Then
-            If System.Web.HttpContext.Current.Request.UrlReferrer.AbsolutePath.ToLower().ToString().Contains("cydetec") Then
+            If System.Web.HttpContext.Current.Request.UrlReferrer.AbsolutePath.ToLower().Contains("cydetec") Then
                 ' This runs on every request, before Load. A referrer path containing "cydetec"
                 ' in any case sends the visitor to that login, and the current query string goes
                 ' along. An empty query string leaves a trailing "?".
