@@ -169,11 +169,11 @@ Partial Public Class Login
             If (emailRegex.IsMatch(txtEmail.Text.Trim())) Then
                 ' The entered email is looked up as a user name. False leaves the user's
                 ' last-activity time unchanged.
-                Dim ul As MembershipUser = Membership.GetUser(txtEmail.Text.Trim(), False)
-                If ul IsNot Nothing Then
+                Dim user As MembershipUser = Membership.GetUser(txtEmail.Text.Trim(), False)
+                If user IsNot Nothing Then
                     ' The presenter reads LoginName, so this must be set before the ticket is
                     ' sent.
-                    _loginName = ul.UserName
+                    _loginName = user.UserName
                     rpPresenter.SendPasswordResetTicket()
                     msgBox.ShowPopup(GenericPopup.PopUpButton.OK, popupIcon:=GenericPopup.PopUpIcon.Information, popupTitle:="Email Sent", popupBody:="An email containing password reset instruction has been sent to " + txtEmail.Text.Trim() + ".", modalPopupWidth:=GenericPopup.PopUpWidth.Width400px)
                 Else
